@@ -1,0 +1,100 @@
+''' <summary>
+''' Label that displays one grid value and hands itself to the grid's editor when clicked.
+''' </summary>
+Public Class TextBoxCell
+    Inherits Label
+
+    Dim mGridDetail As GridDetail
+    Dim mRowNo As Integer
+    Dim mRow As GridRow
+    Dim mPropertyCell As Object
+    Dim mDataField As String
+
+    Public Sub New()
+        BackColor = Color.LightBlue
+        TextAlign = ContentAlignment.MiddleLeft
+        BorderStyle = Windows.Forms.BorderStyle.FixedSingle
+        Margin = New Padding(0)
+        Size = New Size(80, 20)
+    End Sub
+
+    Private Sub TextBoxCell1_Layout(sender As Object, e As System.Windows.Forms.LayoutEventArgs) Handles Me.Layout
+        ' Reset on every layout so the fixed 80x20 size set in the constructor is kept instead of
+        ' sizing to the text.
+        Me.AutoSize = False
+    End Sub
+
+    Public Property GridDetail() As GridDetail
+        Get
+            GridDetail = mGridDetail
+        End Get
+        Set(ByVal Value As GridDetail)
+            mGridDetail = Value
+        End Set
+    End Property
+
+    Public Property RowNo() As Integer
+        Get
+            Return mRowNo
+        End Get
+        Set(ByVal value As Integer)
+            mRowNo = value
+        End Set
+    End Property
+
+    Public Property Row() As GridRow
+        Get
+            Row = mRow
+        End Get
+        Set(ByVal Value As GridRow)
+            mRow = Value
+        End Set
+    End Property
+
+    Public Property PropertyCell() As Object
+        Get
+            Return mPropertyCell
+        End Get
+        Set(ByVal value As Object)
+            mPropertyCell = value
+        End Set
+    End Property
+
+    Public Property DataField() As String
+        Get
+            Return mDataField
+        End Get
+        Set(ByVal value As String)
+            mDataField = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Shadows is not virtual, so only a set made through a TextBoxCell reference pushes the value
+    ''' to the data source. Setting Text through a Label or Control reference skips that step.
+    ''' </summary>
+    Public Shadows Property text() As String
+        Get
+            Return MyBase.Text
+        End Get
+        Set(ByVal Value As String)
+            MyBase.Text = Value
+
+            ' Without a GridDetail the text still changes, but nothing is written back.
+            If Me.GridDetail IsNot Nothing Then Me.GridDetail.ValueSetDataSource(Me)
+        End Set
+    End Property
+
+    Private Sub Me_clicked() Handles Me.Click
+        ' The cell must sit directly in a GridRow that has a GridDetail, or this cast or the next
+        ' call fails.
+        Dim lRowData As GridRow = Me.Parent
+        lRowData.GridDetail.StartEditing(Me)
+    End Sub
+
+    Public Overridable Function Clone() As Object
+        Dim lClone As New Object
+        lClone = Me
+        Return lClone
+    End Function
+End Class

@@ -1,0 +1,106 @@
+''' <summary>
+''' One editor box is shared by the whole grid and moved over whichever cell is being edited.
+''' </summary>
+Public Class TextBoxEditingCell
+    Inherits TextBox
+    Private mTargetCell As TextBoxCell
+    Private mGridDetail As GridDetail
+    Friend WithEvents Row As GridRow
+    Public Event EndEdit(ByVal sender As Object, ByVal e As GridDetailEventArgs)
+
+    Public Property GridDetail() As GridDetail
+        Get
+            Return mGridDetail
+        End Get
+        Set(ByVal value As GridDetail)
+            mGridDetail = value
+        End Set
+    End Property
+
+    Public Property TargetCell() As TextBoxCell
+        Get
+            Return mTargetCell
+        End Get
+        Set(ByVal value As TextBoxCell)
+            mTargetCell = value
+        End Set
+
+    End Property
+
+    Private Sub TextBoxTabEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        Dim tEndEdit As Boolean = False
+        Dim tGridDetailEventArgs As New GridDetailEventArgs
+        If e.Control = True Then
+            Select Case e.KeyCode
+                Case Keys.Up
+                    Try
+                        ' The value goes to the data table, then the cell text, then EndEdit, so
+                        ' handlers see the committed value.
+                        GridDetail.ValueSetDataSource(Me)
+                        TargetCell.text = Me.Text
+                        tGridDetailEventArgs.RowNo = TargetCell.RowNo
+                        tGridDetailEventArgs.CellName = TargetCell.Name
+                        RaiseEvent EndEdit(mTargetCell, tGridDetailEventArgs)
+                        ReStartPictureEdit(GridDetail.Rows(mTargetCell.RowNo - 1).Cells(mTargetCell.Name))
+
+                    Catch
+
+                    End Try
+            End Select
+        Else
+            Select Case e.KeyCode
+                Case Keys.Enter, Keys.Down
+                    Try
+                        GridDetail.ValueSetDataSource(Me)
+                        TargetCell.text = Me.Text
+                        tGridDetailEventArgs.RowNo = TargetCell.RowNo
+                        tGridDetailEventArgs.CellName = TargetCell.Name
+                        RaiseEvent EndEdit(mTargetCell, tGridDetailEventArgs)
+                        ' Past the last row Rows returns Nothing and Cells throws; the empty Catch
+                        ' ends the key there, after the value is committed.
+                        ReStartPictureEdit(GridDetail.Rows(mTargetCell.RowNo + 1).Cells(mTargetCell.Name))
+                    Catch
+
+                    End Try
+
+                Case Keys.Tab
+                    Try
+                        GridDetail.ValueSetDataSource(Me)
+                        TargetCell.text = Me.Text
+                        tGridDetailEventArgs.RowNo = TargetCell.RowNo
+                        tGridDetailEventArgs.CellName = TargetCell.Name
+                        RaiseEvent EndEdit(mTargetCell, tGridDetailEventArgs)
+                        If e.Shift = True Then
+
+                            ' Shift+Tab moves backwards, into the previous row before the first
+                            ' cell.
+                            GridDetail.StartPreviousControlEditing(Me)
+                        Else
+
+                            GridDetail.StartNextControlEditing(Me)
+                        End If
+
+                    Catch
+
+                    End Try
+
+                Case Keys.Escape
+            End Select
+        End If
+
+
+    End Sub
+
+    ''' <summary>
+    ''' The destination cell takes the editor's text before editing starts there; StartEditing then
+    ''' commits the previous cell again and raises EndEdit a second time.
+    ''' </summary>
+    Sub ReStartPictureEdit(ByVal OldPicutureEdit As TextBoxCell)
+        If OldPicutureEdit IsNot Nothing Then
+            OldPicutureEdit.Visible = True
+            OldPicutureEdit.Text = Me.Text
+            GridDetail.StartEditing(OldPicutureEdit)
+        End If
+    End Sub
+
+End Class
