@@ -1,14 +1,10 @@
 ''' <summary>
 ''' Label that displays one grid value and hands itself to the grid's editor when clicked.
 ''' </summary>
-Public Class TextBoxCell
+Partial Public Class TextBoxCell
     Inherits Label
 
-    Dim mGridDetail As GridDetail
-    Dim mRowNo As Integer
-    Dim mRow As GridRow
     Dim mPropertyCell As Object
-    Dim mDataField As String
 
     Public Sub New()
         BackColor = Color.LightBlue
@@ -24,48 +20,12 @@ Public Class TextBoxCell
         Me.AutoSize = False
     End Sub
 
-    Public Property GridDetail() As GridDetail
-        Get
-            GridDetail = mGridDetail
-        End Get
-        Set(ByVal Value As GridDetail)
-            mGridDetail = Value
-        End Set
-    End Property
-
-    Public Property RowNo() As Integer
-        Get
-            Return mRowNo
-        End Get
-        Set(ByVal value As Integer)
-            mRowNo = value
-        End Set
-    End Property
-
-    Public Property Row() As GridRow
-        Get
-            Row = mRow
-        End Get
-        Set(ByVal Value As GridRow)
-            mRow = Value
-        End Set
-    End Property
-
     Public Property PropertyCell() As Object
         Get
             Return mPropertyCell
         End Get
         Set(ByVal value As Object)
             mPropertyCell = value
-        End Set
-    End Property
-
-    Public Property DataField() As String
-        Get
-            Return mDataField
-        End Get
-        Set(ByVal value As String)
-            mDataField = value
         End Set
     End Property
 

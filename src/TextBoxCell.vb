@@ -1,8 +1,7 @@
 ''' <summary>
 ''' A text-box cell that lives in a GridRow and writes its text to the grid's data table row.
 ''' </summary>
-Public Class TextBoxCell
-    Inherits TextBox
+Partial Public Class TextBoxCell
 
     Private mRowNo As Integer
     Private mDataField As String

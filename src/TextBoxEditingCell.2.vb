@@ -1,9 +1,7 @@
-Public Class TextBoxEditingCell
+Partial Public Class TextBoxEditingCell
     Inherits TextBox
 
-    Dim mTargetCell As TextBoxCell
     Dim mRow As GridRow
-    Dim mGridDetail As GridDetail
 
     Public Sub New()
         BorderStyle = BorderStyle.FixedSingle
@@ -27,30 +25,12 @@ Public Class TextBoxEditingCell
         End Set
     End Property
 
-    Public Property TargetCell() As TextBoxCell
-        Get
-            TargetCell = mTargetCell
-        End Get
-        Set(ByVal Value As TextBoxCell)
-            mTargetCell = Value
-        End Set
-    End Property
-
     Public Property Row() As GridRow
         Get
             Row = mRow
         End Get
         Set(ByVal Value As GridRow)
             mRow = Value
-        End Set
-    End Property
-
-    Public Property GridDetail() As GridDetail
-        Get
-            GridDetail = mGridDetail
-        End Get
-        Set(ByVal Value As GridDetail)
-            mGridDetail = Value
         End Set
     End Property
 

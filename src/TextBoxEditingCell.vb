@@ -1,11 +1,10 @@
 ''' <summary>
 ''' One editor box is shared by the whole grid and moved over whichever cell is being edited.
 ''' </summary>
-Public Class TextBoxEditingCell
+Partial Public Class TextBoxEditingCell
     Inherits TextBox
     Private mTargetCell As TextBoxCell
     Private mGridDetail As GridDetail
-    Friend WithEvents Row As GridRow
     Public Event EndEdit(ByVal sender As Object, ByVal e As GridDetailEventArgs)
 
     Public Property GridDetail() As GridDetail
