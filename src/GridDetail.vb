@@ -265,7 +265,8 @@ Public Class GridDetail
     ''' Throws when the row or cell does not exist; only the cell text changes, not the data table.
     ''' </summary>
     Public Sub SetValue(ByVal iRowNo As Integer, ByVal iCellName As String, ByVal iValue As String)
-        Rows(iRowNo).Cells(iCellName).text = iValue
+        ' Set through a Label reference, so TextBoxCell's write-back to the table is skipped.
+        CType(Rows(iRowNo).Cells(iCellName), Label).Text = iValue
     End Sub
 
     Function Rows(ByVal iRowNo As Integer) As GridRow
