@@ -8,7 +8,7 @@ Public Class GridDetail
     Private mRowCount As Integer
     Private mDataSource As DataTable
     Private mRowMargin As Integer
-    Private wTextBoxEditingCell As New TextBoxEditingCell
+    Private WithEvents wTextBoxEditingCell As New TextBoxEditingCell
     Private mAllowAddRows As Boolean
     Public Event EndEdit(ByVal sender As Object, ByVal e As GridDetailEventArgs)
     Public Property AllowAddRows() As Boolean
@@ -112,6 +112,13 @@ Public Class GridDetail
             ' the same order and count.
             DataSource.Rows.Item(iTargetEditingCell.TargetCell.RowNo).Item(iTargetEditingCell.TargetCell.DataField) = iTargetEditingCell.Text
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The editor's own EndEdit (Down, Ctrl+Up, Tab) reaches callers as the grid's EndEdit.
+    ''' </summary>
+    Private Sub wTextBoxEditingCell_EndEdit(ByVal sender As Object, ByVal e As GridDetailEventArgs) Handles wTextBoxEditingCell.EndEdit
+        RaiseEvent EndEdit(sender, e)
     End Sub
 
     Public Sub ValueSetDataSource(ByVal iCell As TextBoxCell)

@@ -35,11 +35,11 @@ Partial Public Class TextBoxEditingCell
     End Property
 
     Private Sub TextBox1_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        ' Marking Enter as handled stops the beep a single-line TextBox gives. Moving between
-        ' cells is done in KeyDown.
+        ' Marking Enter and Tab as handled stops the beep a single-line TextBox gives and keeps Tab
+        ' out of the text. Moving between cells is done in KeyDown.
         If e.KeyChar = vbCr Then e.Handled = True
 
-        If e.KeyChar = vbTab Then MsgBox("aaa")
+        If e.KeyChar = vbTab Then e.Handled = True
     End Sub
 
 

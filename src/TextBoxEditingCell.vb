@@ -26,6 +26,11 @@ Partial Public Class TextBoxEditingCell
 
     End Property
 
+    Private Sub TextBoxTabEdit_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
+        ' A single-line TextBox leaves Tab to the form; taking it as an input key lets KeyDown see it.
+        If e.KeyCode = Keys.Tab Then e.IsInputKey = True
+    End Sub
+
     Private Sub TextBoxTabEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim tEndEdit As Boolean = False
         Dim tGridDetailEventArgs As New GridDetailEventArgs
@@ -48,7 +53,7 @@ Partial Public Class TextBoxEditingCell
             End Select
         Else
             Select Case e.KeyCode
-                Case Keys.Enter, Keys.Down
+                Case Keys.Down
                     Try
                         GridDetail.ValueSetDataSource(Me)
                         TargetCell.text = Me.Text
