@@ -278,7 +278,8 @@ Public Class GridDetail
 
     Function Rows(ByVal iRowNo As Integer) As GridRow
         For Each tControl In Controls
-            If TypeOf tControl Is GridRow Then
+            ' The hidden design row (RowNo -1) is not a grid row, so no row comes before row 0.
+            If TypeOf tControl Is GridRow AndAlso Not TypeOf tControl Is RowDesign Then
                 If CType(tControl, GridRow).RowNo = iRowNo Then
                     Return CType(tControl, GridRow)
                 End If
@@ -381,7 +382,7 @@ Public Class GridDetail
         End If
     End Sub
     Public Sub AddUnFixedRow()
-        Rows(RowCount - 1).FixedRowState = True
+        If RowCount > 0 Then Rows(RowCount - 1).FixedRowState = True
         AddRow(1, False)
     End Sub
 

@@ -53,8 +53,19 @@ Partial Public Class TextBoxCell
     End Sub
 
     Public Overridable Function Clone() As Object
-        Dim lClone As New Object
-        lClone = Me
+        ' A new cell of the same type with this cell's values. No grid is set, so the copy writes
+        ' nothing back; Name is set after DataField, which overwrites it.
+        Dim lClone As TextBoxCell = CType(Activator.CreateInstance(Me.GetType), TextBoxCell)
+        lClone.DataField = DataField
+        lClone.Name = Name
+        lClone.RowNo = RowNo
+        lClone.Bounds = Bounds
+        lClone.TabIndex = TabIndex
+        lClone.BackColor = BackColor
+        lClone.ForeColor = ForeColor
+        lClone.Enabled = Enabled
+        lClone.PropertyCell = PropertyCell
+        lClone.text = text
         Return lClone
     End Function
 End Class

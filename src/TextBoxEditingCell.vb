@@ -96,13 +96,12 @@ Partial Public Class TextBoxEditingCell
     End Sub
 
     ''' <summary>
-    ''' The destination cell takes the editor's text before editing starts there; StartEditing then
-    ''' commits the previous cell again and raises EndEdit a second time.
+    ''' The destination cell keeps its own text, which the editor takes; StartEditing first commits
+    ''' the previous cell again and raises EndEdit a second time.
     ''' </summary>
     Sub ReStartPictureEdit(ByVal OldPicutureEdit As TextBoxCell)
         If OldPicutureEdit IsNot Nothing Then
             OldPicutureEdit.Visible = True
-            OldPicutureEdit.Text = Me.Text
             GridDetail.StartEditing(OldPicutureEdit)
         End If
     End Sub

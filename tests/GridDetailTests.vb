@@ -28,6 +28,10 @@ Public Class GridDetailTests
         Assert.Equal(4, tGrid.DataSource.Rows.Count)
         Assert.True(tGrid.Rows(2).FixedRowState)
         Assert.False(tGrid.Rows(3).FixedRowState)
+        ' With no rows yet the blank row is the first one.
+        tGrid = NewGrid(True, False)
+        Assert.Equal(1, tGrid.RowCount)
+        Assert.False(tGrid.Rows(0).FixedRowState)
     End Sub
 
     <Fact>
@@ -74,6 +78,11 @@ Public Class GridDetailTests
         Assert.Equal("Rome", tGrid.GetValue(1, "City"))
         Assert.Null(tGrid.Rows(2))
         Assert.Null(tGrid.Rows(1).Cells("Done"))
+        ' A clone is a new cell with the same values; adding it elsewhere leaves the original.
+        Dim tClone As TextBoxCell = tGrid.Rows(1).Cells("City").Clone()
+        tGrid.Rows(0).Controls.Add(tClone)
+        Assert.Equal({"Rome", "City"}, {tClone.Text, tClone.DataField})
+        Assert.Same(tGrid.Rows(1), tGrid.Rows(1).Cells("City").Parent)
     End Sub
 
     <Fact>

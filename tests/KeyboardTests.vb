@@ -39,8 +39,11 @@ Public Class KeyboardTests
         Dim tEditor = Editor(tGrid)
         Press(tEditor, Keys.Down)
         Assert.Same(tGrid.Rows(2).Cells("City"), tEditor.TargetCell)
+        ' The destination keeps its own value, in the cell, the editor and the table.
+        Assert.Equal({"Rome", "Rome", "Rome"}, {tGrid.GetValue(2, "City"), tEditor.Text, tGrid.DataSource.Rows(2)("City")})
         Press(tEditor, Keys.Up Or Keys.Control)
         Assert.Same(tGrid.Rows(1).Cells("City"), tEditor.TargetCell)
+        Assert.Equal("Rome", tGrid.GetValue(2, "City"))
         Press(tEditor, Keys.Down)
         mEnded.Clear()
         tEditor.Text = "Lima"
@@ -48,6 +51,11 @@ Public Class KeyboardTests
         Assert.Same(tGrid.Rows(2).Cells("City"), tEditor.TargetCell)
         Assert.Equal("Lima", tGrid.DataSource.Rows(2)("City"))
         Assert.Equal({"2 City"}, mEnded)
+        ' Above the first row there is no row either; the hidden design row is not one.
+        Raise(tGrid.Rows(0).Cells("Name"), "OnClick", EventArgs.Empty)
+        Press(tEditor, Keys.Up Or Keys.Control)
+        Press(tEditor, Keys.Tab Or Keys.Shift)
+        Assert.Same(tGrid.Rows(0).Cells("Name"), tEditor.TargetCell)
     End Sub
 
     <Fact>
