@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Mono's Windows Forms is not safe with controls made on two threads at once, so the test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Builds the grid the tests drive and raises its controls' events as a program's user would.
 ''' </summary>
