@@ -45,7 +45,7 @@ Partial Public Class TextBoxEditingCell
                         tGridDetailEventArgs.RowNo = TargetCell.RowNo
                         tGridDetailEventArgs.CellName = TargetCell.Name
                         RaiseEvent EndEdit(mTargetCell, tGridDetailEventArgs)
-                        ReStartPictureEdit(GridDetail.Rows(mTargetCell.RowNo - 1).Cells(mTargetCell.Name))
+                        ReStartEditing(GridDetail.Rows(mTargetCell.RowNo - 1).Cells(mTargetCell.Name))
 
                     Catch
 
@@ -62,7 +62,7 @@ Partial Public Class TextBoxEditingCell
                         RaiseEvent EndEdit(mTargetCell, tGridDetailEventArgs)
                         ' Past the last row Rows returns Nothing and Cells throws; the empty Catch
                         ' ends the key there, after the value is committed.
-                        ReStartPictureEdit(GridDetail.Rows(mTargetCell.RowNo + 1).Cells(mTargetCell.Name))
+                        ReStartEditing(GridDetail.Rows(mTargetCell.RowNo + 1).Cells(mTargetCell.Name))
                     Catch
 
                     End Try
@@ -99,10 +99,10 @@ Partial Public Class TextBoxEditingCell
     ''' The destination cell keeps its own text, which the editor takes; StartEditing first commits
     ''' the previous cell again and raises EndEdit a second time.
     ''' </summary>
-    Sub ReStartPictureEdit(ByVal OldPicutureEdit As TextBoxCell)
-        If OldPicutureEdit IsNot Nothing Then
-            OldPicutureEdit.Visible = True
-            GridDetail.StartEditing(OldPicutureEdit)
+    Sub ReStartEditing(ByVal iCell As TextBoxCell)
+        If iCell IsNot Nothing Then
+            iCell.Visible = True
+            GridDetail.StartEditing(iCell)
         End If
     End Sub
 
