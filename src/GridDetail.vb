@@ -174,28 +174,27 @@ Public Class GridDetail
                         ' Creates the design cell's exact runtime type with no arguments, so
                         ' subclasses such as TextBoxCellForNo are kept.
                         Dim tObjNewCell As Object = tType.InvokeMember(String.Empty, System.Reflection.BindingFlags.CreateInstance, Nothing, Nothing, Nothing)
-                        Dim tObjTextBoxCell As New TextBoxCell
-                        Dim tType2 As Type = tObjTextBoxCell.GetType
+                        Dim tType2 As Type = GetType(TextBoxCell)
                         Dim tType2Properties() As System.Reflection.PropertyInfo = tType2.GetProperties
                         Dim tTypeProperties() As System.Reflection.PropertyInfo = tType.GetProperties
-                        Dim tIsOtherProperty As Boolean = False
+                        Dim tIsTextBoxCellProperty As Boolean = False
 
                         ' Copies only writable properties that TextBoxCell itself lacks, meaning
                         ' ones added by the subclass; shared ones are set explicitly below.
                         For j = 0 To tTypeProperties.Length - 1
                             For i = 0 To tType2Properties.Length - 1
                                 If tType2Properties(i).Name = tTypeProperties(j).Name Then
-                                    tIsOtherProperty = True
+                                    tIsTextBoxCellProperty = True
 
                                 End If
 
                             Next i
 
-                            If tIsOtherProperty = False AndAlso tTypeProperties(j).CanWrite Then
+                            If tIsTextBoxCellProperty = False AndAlso tTypeProperties(j).CanWrite Then
                                 tTypeProperties(j).SetValue(tObjNewCell, _
                                                             tTypeProperties(j).GetValue(tControl, Nothing), Nothing)
                             End If
-                            tIsOtherProperty = False
+                            tIsTextBoxCellProperty = False
                         Next j
                         CType(tObjNewCell, TextBoxCell).Size = tControl.Size
                         CType(tObjNewCell, TextBoxCell).Location = tControl.Location
@@ -241,16 +240,6 @@ Public Class GridDetail
                     DataSource.Rows.Add()
                 End If
 
-                Dim tPreRow As GridRow
-                Dim tMargin As Integer = 0
-                If RowCount = 0 Then
-                    tPreRow = RowDesign
-                    tMargin = 0
-
-                Else
-                    tPreRow = Rows(RowCount - 1)
-                    tMargin = RowMargin
-                End If
                 ' Rows stack from the design row's position, so row 0 covers it. With height 20,
                 ' margin 2 and design Y 10, row 3 sits at Y (20 + 2) * 3 + 10 = 76.
                 tAddRow.Location = (New Point(mRowDesign.Location.X, _
