@@ -1,5 +1,6 @@
 ''' <summary>
-''' Jobs 1-4, 8 and 9 of the grid, through the library's own classes as a program joins them.
+''' Binding, editing, check boxes and the calls without a table, through the library's own classes
+''' as a program joins them.
 ''' </summary>
 Public Class GridDetailTests
     Inherits GridTestBase

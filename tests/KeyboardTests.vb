@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 5-7: keys raised on the editor that GridDetail holds, as a key press raises them.
+''' Keys raised on the editor that GridDetail holds, as a key press raises them.
 ''' </summary>
 Public Class KeyboardTests
     Inherits GridTestBase
